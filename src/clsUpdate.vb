@@ -91,18 +91,20 @@ Public Class clsUpdate
 				Return False
 			End Try
 
-			Dim sr As New StreamReader(stream)
+			' Closing the reader frees the connection; an open one makes a later check wait.
+			Using sr As New StreamReader(stream)
 
-			While sr.Peek >= 0
-				' Split() breaks on whitespace, and any line that doesn't split into exactly "Name
-				' Version" is skipped. A duplicate name throws, which stops reading the remaining
-				' lines.
-				Dim splitted As String() = sr.ReadLine.Split()
-				If splitted.Count = 2 Then
-					dict.Add(splitted(0), splitted(1))
-					ret = True
-				End If
-			End While
+				While sr.Peek >= 0
+					' Split() breaks on whitespace, and any line that doesn't split into exactly "Name
+					' Version" is skipped. A duplicate name throws, which stops reading the remaining
+					' lines.
+					Dim splitted As String() = sr.ReadLine.Split()
+					If splitted.Count = 2 Then
+						dict.Add(splitted(0), splitted(1))
+						ret = True
+					End If
+				End While
+			End Using
 
 		Catch ex As Exception
 			clsError.ShowError(ex)
