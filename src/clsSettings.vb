@@ -44,11 +44,11 @@ Public Class clsSettings
 				Filtered = CStr(.GetValue(cFiltered, cFiltered))
 				ExportPath = CStr(.GetValue(cExportPath, String.Empty))
 				' With UseLocalIP set, any stored address is ignored and the address is found
-				' again on every load.
+				' again on every load. Without it, the address is looked up only when none is stored.
 				If UseLocalIP Then
 					IpAddress = GetIpAddress()
 				Else
-					IpAddress = CStr(.GetValue(cIpAddress, GetIpAddress()))
+					IpAddress = If(CStr(.GetValue(cIpAddress)), GetIpAddress())
 				End If
 				' The port is kept as a string and defaults to 41415.
 				PortNum = CStr(.GetValue(cPortNum, 41415))

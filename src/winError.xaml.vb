@@ -54,9 +54,10 @@ Public Class winError
 		Try
 
 			Dim to_email As String = "developer@mail.example"
-			Dim subject As String = $"Error in {txtProgram.Text}"
-			' A mailto body needs its line breaks written as %0D%0A.
-			Dim body As String = $"{txtProgram.Text} ver. {txtVersion.Text}%0D%0ATime: {txtTime.Text}%0D%0AOS: {txtOS.Text}%0D%0A%0D%0A{txtError.Text.Replace(vbCrLf, "%0D%0A")}"
+			Dim subject As String = Uri.EscapeDataString($"Error in {txtProgram.Text}")
+			' Subject and body are URL-escaped, which writes the body's line breaks as %0D%0A. The
+			' error text's lines are kept with LF alone, so each becomes CRLF first.
+			Dim body As String = Uri.EscapeDataString($"{txtProgram.Text} ver. {txtVersion.Text}{vbCrLf}Time: {txtTime.Text}{vbCrLf}OS: {txtOS.Text}{vbCrLf}{vbCrLf}{txtError.Text.Replace(vbLf, vbCrLf)}")
 
 			System.Diagnostics.Process.Start($"mailto:{to_email}?subject={subject}&body={body}")
 
