@@ -33,14 +33,12 @@ Public Class clsUpdate
 				Return String.Empty
 			End If
 
-			Dim NewVersion As String = dict(ProgName)
-
 			'Check if the version on network is newer than local.
 			If Not NewExists(ProgName, CurrentVersion) Then
 				Return String.Empty
 			End If
 
-			Return NewVersion
+			Return dict(ProgName)
 
 		Catch ex As Exception
 			clsError.ShowError(ex)
@@ -53,9 +51,9 @@ Public Class clsUpdate
 
 		Dim splits As String() = assembly.FullName.Split(","c)
 		Dim prog As String = splits(0)
-		Dim splitVer2 As String() = splits(1).Split("="c)
-		Dim splitVer3 As String() = splitVer2(1).Split("."c)
-		Dim ver As String = String.Join(".", splitVer3(0), splitVer3(1), splitVer3(2))
+		Dim verField As String() = splits(1).Split("="c)
+		Dim verSplit As String() = verField(1).Split("."c)
+		Dim ver As String = String.Join(".", verSplit(0), verSplit(1), verSplit(2))
 
 		Return CheckUpdate(prog, ver)
 
