@@ -12,8 +12,7 @@ Public Class winAbout
 		Try
 			' A Hyperlink outside a navigation host doesn't open anything itself, so the default
 			' browser is started here. Handled stops further routing.
-			Dim starter As New ProcessStartInfo(e.Uri.AbsoluteUri)
-			Process.Start(starter)
+			Process.Start(New ProcessStartInfo(e.Uri.AbsoluteUri))
 			e.Handled = True
 		Catch ex As Exception
 			clsError.ShowError(ex)
@@ -29,21 +28,20 @@ Public Class winAbout
 			txtProgram.Text = My.Application.Info.ProductName
 
 			With My.Application.Info.Version
-				Dim ver As String = $"Version { .Major}.{ .Minor}.{ .Build} {ExeDate.ToShortDateString}"
-				txtVersion.Text = ver
+				txtVersion.Text = $"Version { .Major}.{ .Minor}.{ .Build} {ExeDate.ToShortDateString}"
 			End With
 
 			txtCopyright.Text = My.Application.Info.Copyright
 
 			' Empty also results when the check couldn't run (no network, failed download, name
 			' not listed), and the "latest version" box then shows anyway.
-			Dim n As String = clsUpdate.CheckUpdate
+			Dim newVersion As String = clsUpdate.CheckUpdate
 
-			If n = String.Empty Then
+			If newVersion = String.Empty Then
 				brdCurrent.Visibility = Visibility.Visible
 			Else
 				brdNewVersion.Visibility = Visibility.Visible
-				txtNewVer.Text = $"Version {n} is available."
+				txtNewVer.Text = $"Version {newVersion} is available."
 			End If
 
 		Catch ex As Exception
