@@ -36,11 +36,11 @@ Public Class winError
 	''' </summary>
 	Private Function FilterErrorText(ErrorText As String) As String
 
-		Dim s As String() = ErrorText.Split(vbCr)
+		Dim lines As String() = ErrorText.Split(vbCr)
 		Dim sb As New StringBuilder
-		sb.Append(s(0))
+		sb.Append(lines(0))
 
-		For Each xline As String In s
+		For Each xline As String In lines
 			If xline.Contains(".vb:") Then
 				sb.Append(xline)
 			End If
